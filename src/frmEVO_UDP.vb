@@ -64,9 +64,8 @@ Public Class frmEVO_UDP
             SocketNO = CInt(txtSocket.Text)
             ' Creates a UdpClient for reading incoming data.
             receivingUdpClient = New UdpClient(SocketNO)
-            'Starts 'ReceiveMessages' as a separate thread
-            ThreadReceive = New Thread(AddressOf ReceiveMessages)
-            ThreadReceive.Start()
+            'Starts the wait for 'ReceiveMessages' as a separate thread
+            NewInitialize()
             TextBox1.Enabled = True
             Button2.Enabled = True
             Button1.Enabled = False
@@ -78,15 +77,12 @@ Public Class frmEVO_UDP
 
     End Sub
 
-    Public Sub ReceiveMessages()
-        Dim receiveBytes As [Byte]()
+    Public Sub ReceiveMessages(ByVal receiveBytes As [Byte]())
         Dim returnData As String
         Dim BITTEXT As String
         Dim i, y, bitCount, byteCount As Integer
         Dim tempBITS As BitArray
         Try
-            ' Receives a message on the port specified
-            receiveBytes = receivingUdpClient.Receive(RemoteIpEndPoint)
             txtIP.Text = RemoteIpEndPoint.Address.ToString
             txtPort.Text = RemoteIpEndPoint.Port.ToString
             tempBITS = New BitArray(receiveBytes)
@@ -158,7 +154,6 @@ Public Class frmEVO_UDP
                 Next
             End If
             TextBox1.Text = TextBox1.Text & vbCrLf
-            NewInitialize()
             'HARD CODE THIS PLACE THE EVO ADDRESSING AND THEN ECHO THE REST
             sendBytes(14) = &H0   'READ FLAG
             sendBytes(15) = &H42  'message code (Go-uP-RT).
@@ -183,9 +178,16 @@ Public Class frmEVO_UDP
     End Sub 'ReceiveMessages
 
     Sub NewInitialize()
-        ' Initialize the thread (with the main running subroutine)
+        ' Initialize the thread: it waits for a message on the port specified, then hands it to
+        ' ReceiveMessages on the form's thread, the only one that may touch the controls
         Console.WriteLine("Thread *Thread Receive* reinitialized")
-        ThreadReceive = New Thread(AddressOf ReceiveMessages)
+        ThreadReceive = New Thread(Sub()
+                                       Try
+                                           Invoke(New Action(Of Byte())(AddressOf ReceiveMessages), receivingUdpClient.Receive(RemoteIpEndPoint))
+                                       Catch ex As Exception
+                                           Console.WriteLine(ex.Message)
+                                       End Try
+                                   End Sub)
         ThreadReceive.Start()
     End Sub 'NewInitialize
 
@@ -230,8 +232,9 @@ Public Class frmEVO_UDP
             ' requires.
             receivingUdpClient.Connect(GLOIP, GLOINTPORT)
             ' Send the message
-            receivingUdpClient.Send(sendBytes, 20)
+            theByte = receivingUdpClient.Send(sendBytes, 20)
             Console.WriteLine("No of bytes send " & CStr(theByte))
+            temp_ValueString = New BitArray(sendBytes)
             bitCount = 0
             byteCount = 0
             y = 0
@@ -257,10 +260,12 @@ Public Class frmEVO_UDP
         Catch ex As Exception
             Console.WriteLine(ex.Message)
         End Try
-        ' Closes the underlying socket
+        ' Closes the underlying socket, which Connect tied to one sender
         receivingUdpClient.Close()
-        ' Listen binds a new client to the same port, which needs the old one closed first.
-        Listen()
+        ' A new client on the same port, which needs the old one closed first, waits for the next
+        ' datagram; the log is kept.
+        receivingUdpClient = New UdpClient(SocketNO)
+        NewInitialize()
     End Sub
 
     Sub Set_IP()

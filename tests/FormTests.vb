@@ -19,6 +19,10 @@ Public Class FormTests
         End Using
     End Function
 
+    Private Shared Function Count(first As Integer, n As Integer) As Byte()
+        Return Enumerable.Range(first, n).Select(Function(i) CByte(i)).ToArray()
+    End Function
+
     <Fact>
     Public Sub StartListensAndAnswers()
         Dim form As New frmEVO_UDP()
@@ -27,6 +31,50 @@ Public Class FormTests
             Assert.False(form.Controls("Button1").Enabled)
             Assert.True(form.Controls("Button2").Enabled)
             Assert.Equal(20, Exchange(New Byte(9) {}).Length)
+        Finally
+            form.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ReplyEchoesPayloadAfterSenderAddressAndTracesItsBits()
+        Dim form As New frmEVO_UDP()
+        form.Show()
+        Dim console As New IO.StringWriter()
+        Dim standardOut = System.Console.Out
+        Try
+            Assert.Equal(Count(4, 14).Concat({0, &H42, 0, 0, 0, &H14}), Exchange(Count(0, 30)))
+            System.Console.SetOut(console)
+            Assert.Equal(Count(4, 6).Concat({0, 0, 127, 0, 0, 1, &H13, &H8A, 0, &H42, 0, 0, 0, &H14}), Exchange(Count(0, 10), fromPort:=5002))
+            Assert.Equal("127.0.0.1", form.Controls("txtIP").Text)
+            Assert.Equal("5002", form.Controls("txtPort").Text)
+        Finally
+            System.Console.SetOut(standardOut)
+            form.Close()
+        End Try
+        Dim trace = console.ToString()
+        Assert.Contains("No of bytes send 20", trace)
+        Assert.Equal(20, Regex.Matches(trace, "^([01] ){8}", RegexOptions.Multiline).Count)
+        Assert.DoesNotContain("Object reference", trace)
+    End Sub
+
+    <Fact>
+    Public Sub DetailedLogKeepsEveryDatagram()
+        Dim form As New frmEVO_UDP()
+        form.Show()
+        Try
+            CType(form.Controls("chkBit"), CheckBox).Checked = True
+            Dim message = Text.Encoding.Unicode.GetBytes("ABCDEFGH")
+            Assert.NotNull(Exchange(message, fromPort:=5003))
+            Assert.NotNull(Exchange(message, fromPort:=5003))
+            Dim log = form.Controls("TextBox1").Text
+            For Each line In {"A message is received from 127.0.0.1/ 5003 and being processed", "The length of the message is 16",
+                              "The message received is ""ABCDEFGH""", "The Received bytes are 65 0 66 0 67 0 68 0 69 0 70 0 71 0 72 0 ",
+                              "0)  0 1 0 0 0 0 0 1", "15)  0 0 0 0 0 0 0 0"}
+                Assert.Equal(2, Regex.Matches(log, Regex.Escape(line)).Count)
+            Next
+            Assert.Equal(32, CType(form.Controls("lbReceived"), ListBox).Items.Count)
+            Assert.Equal(40, CType(form.Controls("lbSend"), ListBox).Items.Count)
         Finally
             form.Close()
         End Try
