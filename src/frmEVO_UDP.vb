@@ -210,6 +210,7 @@ Public Class frmEVO_UDP
 
     Private Sub Form1_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         Try
+            ThreadReceive.Abort()
             receivingUdpClient.Close()
         Catch ex As Exception
             Console.WriteLine(ex.Message)

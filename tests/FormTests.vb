@@ -80,4 +80,34 @@ Public Class FormTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub StopFreesThePortAndStartListensOnTheTypedOne()
+        Dim form As New frmEVO_UDP()
+        form.Show()
+        Try
+            CType(form.Controls("Button2"), Button).PerformClick()
+            Assert.Null(Exchange(New Byte(9) {}))
+            Assert.True(form.Controls("Button1").Enabled)
+            Assert.False(CType(form.Controls("txtSocket"), TextBox).ReadOnly)
+            form.Controls("txtSocket").Text = "12x4"
+            CType(form.Controls("Button1"), Button).PerformClick()
+            Assert.Contains("Conversion from string ""12x4"" to type 'Integer' is not valid.", form.Controls("TextBox1").Text)
+            Assert.True(form.Controls("Button1").Enabled)
+            form.Controls("txtSocket").Text = "4321"
+            CType(form.Controls("Button1"), Button).PerformClick()
+            Assert.Equal(20, Exchange(New Byte(9) {}, toPort:=4321).Length)
+        Finally
+            form.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ClosingTheListeningFormEndsTheReceive()
+        Dim form As New frmEVO_UDP()
+        form.Show()
+        form.Close()
+        Assert.True(form.ThreadReceive.Join(3000))
+        Assert.Null(Exchange(New Byte(9) {}))
+    End Sub
+
 End Class
