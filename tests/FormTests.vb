@@ -23,26 +23,17 @@ Public Class FormTests
         Return Enumerable.Range(first, n).Select(Function(i) CByte(i)).ToArray()
     End Function
 
+    ''' <summary>The start job: the reply echoes the payload after the sender's address and port, and
+    ''' the console traces the reply's bits.</summary>
     <Fact>
-    Public Sub StartListensAndAnswers()
-        Dim form As New frmEVO_UDP()
-        form.Show()
-        Try
-            Assert.False(form.Controls("Button1").Enabled)
-            Assert.True(form.Controls("Button2").Enabled)
-            Assert.Equal(20, Exchange(New Byte(9) {}).Length)
-        Finally
-            form.Close()
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub ReplyEchoesPayloadAfterSenderAddressAndTracesItsBits()
+    Public Sub StartListensAndAnswersEachDatagram()
         Dim form As New frmEVO_UDP()
         form.Show()
         Dim console As New IO.StringWriter()
         Dim standardOut = System.Console.Out
         Try
+            Assert.False(form.Controls("Button1").Enabled)
+            Assert.True(form.Controls("Button2").Enabled)
             Assert.Equal(Count(4, 14).Concat({0, &H42, 0, 0, 0, &H14}), Exchange(Count(0, 30)))
             System.Console.SetOut(console)
             Assert.Equal(Count(4, 6).Concat({0, 0, 127, 0, 0, 1, &H13, &H8A, 0, &H42, 0, 0, 0, &H14}), Exchange(Count(0, 10), fromPort:=5002))
