@@ -296,8 +296,8 @@ Public Class frmEVO_UDP
         sendBytes(11) = TEMP_I_ADDRESS4
 
         ' The port goes out high byte first. 5000 is &H1388, giving 13 and 88. The 3-digit form
-        ' 1234 is &H4D2, giving 4 and D2.
-        Dim HEX_Value As String = Hex(txtPort.Text)
+        ' 1234 is &H4D2, giving 4 and D2; a shorter one is padded to 3, so 80 gives 0 and 50.
+        Dim HEX_Value As String = Hex(txtPort.Text).PadLeft(3, "0"c)
         CHAR_S = Len(HEX_Value)
 
 
