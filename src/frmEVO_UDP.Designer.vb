@@ -12,16 +12,16 @@ Partial Class frmEVO_UDP
     End Sub
     Friend WithEvents chkBit As System.Windows.Forms.CheckBox
     Friend WithEvents txtIP As System.Windows.Forms.TextBox
-    Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
+    Friend WithEvents txtLog As System.Windows.Forms.TextBox
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
 
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.
     'Do not modify it using the code editor.
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents btnStart As System.Windows.Forms.Button
     Friend WithEvents txtSocket As System.Windows.Forms.TextBox
-    Friend WithEvents Button2 As System.Windows.Forms.Button
+    Friend WithEvents btnStop As System.Windows.Forms.Button
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents txtPort As System.Windows.Forms.TextBox
@@ -31,10 +31,10 @@ Partial Class frmEVO_UDP
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Me.chkBit = New System.Windows.Forms.CheckBox()
         Me.txtIP = New System.Windows.Forms.TextBox()
-        Me.TextBox1 = New System.Windows.Forms.TextBox()
-        Me.Button1 = New System.Windows.Forms.Button()
+        Me.txtLog = New System.Windows.Forms.TextBox()
+        Me.btnStart = New System.Windows.Forms.Button()
         Me.txtSocket = New System.Windows.Forms.TextBox()
-        Me.Button2 = New System.Windows.Forms.Button()
+        Me.btnStop = New System.Windows.Forms.Button()
         Me.Label1 = New System.Windows.Forms.Label()
         Me.Label2 = New System.Windows.Forms.Label()
         Me.txtPort = New System.Windows.Forms.TextBox()
@@ -58,23 +58,23 @@ Partial Class frmEVO_UDP
         Me.txtIP.TabIndex = 1
         Me.txtIP.Text = ""
         '
-        'TextBox1
+        'txtLog
         '
-        Me.TextBox1.Enabled = False
-        Me.TextBox1.Location = New System.Drawing.Point(0, 280)
-        Me.TextBox1.Multiline = True
-        Me.TextBox1.Name = "TextBox1"
-        Me.TextBox1.ScrollBars = System.Windows.Forms.ScrollBars.Both
-        Me.TextBox1.Size = New System.Drawing.Size(448, 152)
-        Me.TextBox1.TabIndex = 2
-        Me.TextBox1.Text = "INFORMATION"
+        Me.txtLog.Enabled = False
+        Me.txtLog.Location = New System.Drawing.Point(0, 280)
+        Me.txtLog.Multiline = True
+        Me.txtLog.Name = "txtLog"
+        Me.txtLog.ScrollBars = System.Windows.Forms.ScrollBars.Both
+        Me.txtLog.Size = New System.Drawing.Size(448, 152)
+        Me.txtLog.TabIndex = 2
+        Me.txtLog.Text = "INFORMATION"
         '
-        'Button1
+        'btnStart
         '
-        Me.Button1.Location = New System.Drawing.Point(16, 8)
-        Me.Button1.Name = "Button1"
-        Me.Button1.TabIndex = 3
-        Me.Button1.Text = "Start"
+        Me.btnStart.Location = New System.Drawing.Point(16, 8)
+        Me.btnStart.Name = "btnStart"
+        Me.btnStart.TabIndex = 3
+        Me.btnStart.Text = "Start"
         '
         'txtSocket
         '
@@ -83,12 +83,12 @@ Partial Class frmEVO_UDP
         Me.txtSocket.TabIndex = 4
         Me.txtSocket.Text = "1234"
         '
-        'Button2
+        'btnStop
         '
-        Me.Button2.Location = New System.Drawing.Point(104, 8)
-        Me.Button2.Name = "Button2"
-        Me.Button2.TabIndex = 5
-        Me.Button2.Text = "Stop"
+        Me.btnStop.Location = New System.Drawing.Point(104, 8)
+        Me.btnStop.Name = "btnStop"
+        Me.btnStop.TabIndex = 5
+        Me.btnStop.Text = "Stop"
         '
         'Label1
         '
@@ -143,10 +143,10 @@ Partial Class frmEVO_UDP
         Me.Controls.Add(Me.txtPort)
         Me.Controls.Add(Me.Label2)
         Me.Controls.Add(Me.Label1)
-        Me.Controls.Add(Me.Button2)
+        Me.Controls.Add(Me.btnStop)
         Me.Controls.Add(Me.txtSocket)
-        Me.Controls.Add(Me.Button1)
-        Me.Controls.Add(Me.TextBox1)
+        Me.Controls.Add(Me.btnStart)
+        Me.Controls.Add(Me.txtLog)
         Me.Controls.Add(Me.txtIP)
         Me.Controls.Add(Me.chkBit)
         Me.Name = "frmEVO_UDP"

@@ -45,7 +45,7 @@ Public Class frmEVO_UDP
 
     End Sub
 
-    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmEVO_UDP_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         chkBit.Checked = False
         lbReceived.Items.Clear()
         lbSend.Items.Clear()
@@ -54,7 +54,7 @@ Public Class frmEVO_UDP
     End Sub
 
     Private Sub Listen()
-        TextBox1.Text = ""
+        txtLog.Text = ""
         lbReceived.Items.Clear()
         lbSend.Items.Clear()
         txtIP.Text = ""
@@ -66,13 +66,13 @@ Public Class frmEVO_UDP
             receivingUdpClient = New UdpClient(SocketNO)
             'Starts the wait for 'ReceiveMessages' as a separate thread
             NewInitialize()
-            TextBox1.Enabled = True
-            Button2.Enabled = True
-            Button1.Enabled = False
+            txtLog.Enabled = True
+            btnStop.Enabled = True
+            btnStart.Enabled = False
             txtSocket.ReadOnly = True
         Catch ex As Exception
             Console.WriteLine(ex.Message)
-            TextBox1.Text = TextBox1.Text & vbCrLf & ex.Message
+            txtLog.Text = txtLog.Text & vbCrLf & ex.Message
         End Try
 
     End Sub
@@ -94,18 +94,18 @@ Public Class frmEVO_UDP
             returnData = Encoding.Unicode.GetString(receiveBytes)
             If chkBit.Checked = True Then
                 Console.WriteLine("A message is received from IP/port " + txtIP.Text + "/ " + txtPort.Text + " and being processed")
-                TextBox1.Text = TextBox1.Text & vbCrLf & "A message is received from " + txtIP.Text + "/ " + txtPort.Text + " and being processed"
+                txtLog.Text = txtLog.Text & vbCrLf & "A message is received from " + txtIP.Text + "/ " + txtPort.Text + " and being processed"
                 Console.WriteLine("The length of the message is ")
-                TextBox1.Text = TextBox1.Text & vbCrLf & "The length of the message is "
+                txtLog.Text = txtLog.Text & vbCrLf & "The length of the message is "
                 Console.WriteLine(receiveBytes.Length)
-                TextBox1.Text = TextBox1.Text & receiveBytes.Length
+                txtLog.Text = txtLog.Text & receiveBytes.Length
                 Console.WriteLine(returnData)
-                TextBox1.Text = TextBox1.Text & vbCrLf & "The message received is """
-                TextBox1.Text = TextBox1.Text & System.Text.Encoding.Unicode.GetChars(receiveBytes) & """"
-                TextBox1.Text = TextBox1.Text & vbCrLf
-                TextBox1.Text = TextBox1.Text & "The Received bytes are "
+                txtLog.Text = txtLog.Text & vbCrLf & "The message received is """
+                txtLog.Text = txtLog.Text & System.Text.Encoding.Unicode.GetChars(receiveBytes) & """"
+                txtLog.Text = txtLog.Text & vbCrLf
+                txtLog.Text = txtLog.Text & "The Received bytes are "
                 For i = 0 To receiveBytes.Length - 1
-                    TextBox1.Text = TextBox1.Text & receiveBytes(i) & " "
+                    txtLog.Text = txtLog.Text & receiveBytes(i) & " "
                     'ADD DATA TO THE LISTBOX
                     lbReceived.Items.Add(receiveBytes(i))
                 Next i
@@ -121,12 +121,12 @@ Public Class frmEVO_UDP
                 sendBytes(x) = receiveBytes(i)
                 x = x + 1
             Next i
-            TextBox1.Text = TextBox1.Text & vbCrLf
+            txtLog.Text = txtLog.Text & vbCrLf
             If chkBit.Checked = True Then
                 bitCount = 0
                 byteCount = 0
                 y = 0
-                TextBox1.Text = TextBox1.Text & y.ToString & ") "
+                txtLog.Text = txtLog.Text & y.ToString & ") "
                 ' BitArray indexes each byte least significant bit first. Prepending every bit
                 ' makes each printed row read most significant bit first, so byte 5 shows as " 0 0
                 ' 0 0 0 1 0 1".
@@ -142,18 +142,18 @@ Public Class frmEVO_UDP
                     If bitCount = 8 And i <= tempBITS.Length - 1 Then
                         y = y + 1
                         bitCount = 0
-                        TextBox1.Text = TextBox1.Text & BITTEXT
+                        txtLog.Text = txtLog.Text & BITTEXT
                         BITTEXT = ""
                         returnData = ""
-                        TextBox1.Text = TextBox1.Text & vbCrLf
+                        txtLog.Text = txtLog.Text & vbCrLf
                         If i <> tempBITS.Length - 1 Then
-                            TextBox1.Text = TextBox1.Text & y.ToString & ") "
+                            txtLog.Text = txtLog.Text & y.ToString & ") "
                             Console.WriteLine()
                         End If
                     End If
                 Next
             End If
-            TextBox1.Text = TextBox1.Text & vbCrLf
+            txtLog.Text = txtLog.Text & vbCrLf
             'HARD CODE THIS PLACE THE EVO ADDRESSING AND THEN ECHO THE REST
             sendBytes(14) = &H0   'READ FLAG
             sendBytes(15) = &H42  'message code (Go-uP-RT).
@@ -191,24 +191,24 @@ Public Class frmEVO_UDP
         ThreadReceive.Start()
     End Sub 'NewInitialize
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub btnStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStart.Click
         Listen()
     End Sub
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
+    Private Sub btnStop_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStop.Click
         Try
             ThreadReceive.Abort()
             receivingUdpClient.Close()
-            TextBox1.Enabled = False
-            Button2.Enabled = False
-            Button1.Enabled = True
+            txtLog.Enabled = False
+            btnStop.Enabled = False
+            btnStart.Enabled = True
             txtSocket.ReadOnly = False
         Catch ex As Exception
             Console.WriteLine(ex.Message)
         End Try
     End Sub
 
-    Private Sub Form1_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+    Private Sub frmEVO_UDP_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         Try
             ThreadReceive.Abort()
             receivingUdpClient.Close()

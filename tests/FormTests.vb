@@ -32,8 +32,8 @@ Public Class FormTests
         Dim console As New IO.StringWriter()
         Dim standardOut = System.Console.Out
         Try
-            Assert.False(form.Controls("Button1").Enabled)
-            Assert.True(form.Controls("Button2").Enabled)
+            Assert.False(form.Controls("btnStart").Enabled)
+            Assert.True(form.Controls("btnStop").Enabled)
             Assert.Equal(Count(4, 14).Concat({0, &H42, 0, 0, 0, &H14}), Exchange(Count(0, 30)))
             System.Console.SetOut(console)
             Assert.Equal(Count(4, 6).Concat({0, 0, 127, 0, 0, 1, &H13, &H8A, 0, &H42, 0, 0, 0, &H14}), Exchange(Count(0, 10), fromPort:=5002))
@@ -58,7 +58,7 @@ Public Class FormTests
             Dim message = Text.Encoding.Unicode.GetBytes("ABCDEFGH")
             Assert.NotNull(Exchange(message, fromPort:=5003))
             Assert.NotNull(Exchange(message, fromPort:=5003))
-            Dim log = form.Controls("TextBox1").Text
+            Dim log = form.Controls("txtLog").Text
             For Each line In {"A message is received from 127.0.0.1/ 5003 and being processed", "The length of the message is 16",
                               "The message received is ""ABCDEFGH""", "The Received bytes are 65 0 66 0 67 0 68 0 69 0 70 0 71 0 72 0 ",
                               "0)  0 1 0 0 0 0 0 1", "15)  0 0 0 0 0 0 0 0"}
@@ -76,16 +76,16 @@ Public Class FormTests
         Dim form As New frmEVO_UDP()
         form.Show()
         Try
-            CType(form.Controls("Button2"), Button).PerformClick()
+            CType(form.Controls("btnStop"), Button).PerformClick()
             Assert.Null(Exchange(New Byte(9) {}))
-            Assert.True(form.Controls("Button1").Enabled)
+            Assert.True(form.Controls("btnStart").Enabled)
             Assert.False(CType(form.Controls("txtSocket"), TextBox).ReadOnly)
             form.Controls("txtSocket").Text = "12x4"
-            CType(form.Controls("Button1"), Button).PerformClick()
-            Assert.Contains("Conversion from string ""12x4"" to type 'Integer' is not valid.", form.Controls("TextBox1").Text)
-            Assert.True(form.Controls("Button1").Enabled)
+            CType(form.Controls("btnStart"), Button).PerformClick()
+            Assert.Contains("Conversion from string ""12x4"" to type 'Integer' is not valid.", form.Controls("txtLog").Text)
+            Assert.True(form.Controls("btnStart").Enabled)
             form.Controls("txtSocket").Text = "4321"
-            CType(form.Controls("Button1"), Button).PerformClick()
+            CType(form.Controls("btnStart"), Button).PerformClick()
             Assert.Equal(20, Exchange(New Byte(9) {}, toPort:=4321).Length)
         Finally
             form.Close()
