@@ -80,7 +80,7 @@ Public Class frmEVO_UDP
     Public Sub ReceiveMessages(ByVal receiveBytes As [Byte]())
         Dim returnData As String
         Dim BITTEXT As String
-        Dim i, y, bitCount, byteCount As Integer
+        Dim i, y, bitCount As Integer
         Dim tempBITS As BitArray
         Try
             txtIP.Text = RemoteIpEndPoint.Address.ToString
@@ -124,7 +124,6 @@ Public Class frmEVO_UDP
             txtLog.Text = txtLog.Text & vbCrLf
             If chkBit.Checked = True Then
                 bitCount = 0
-                byteCount = 0
                 y = 0
                 txtLog.Text = txtLog.Text & y.ToString & ") "
                 ' BitArray indexes each byte least significant bit first. Prepending every bit
@@ -144,7 +143,6 @@ Public Class frmEVO_UDP
                         bitCount = 0
                         txtLog.Text = txtLog.Text & BITTEXT
                         BITTEXT = ""
-                        returnData = ""
                         txtLog.Text = txtLog.Text & vbCrLf
                         If i <> tempBITS.Length - 1 Then
                             txtLog.Text = txtLog.Text & y.ToString & ") "
@@ -220,12 +218,8 @@ Public Class frmEVO_UDP
 
     Private Sub Send_Back()
         Dim theByte As Integer
-        Dim temp_ValueString As BitArray
+        Dim tempBITS As BitArray
         Dim bitCount As Integer
-        Dim y As Integer
-        Dim byteCount As Integer
-        Dim BITTEXT As String
-        Dim BITS As String
         Try
             GLOIP = IPAddress.Parse(txtIP.Text)
             GLOINTPORT = CInt(txtPort.Text)
@@ -234,26 +228,19 @@ Public Class frmEVO_UDP
             receivingUdpClient.Connect(GLOIP, GLOINTPORT)
             ' Send the message
             theByte = receivingUdpClient.Send(sendBytes, 20)
-            Console.WriteLine("No of bytes send " & CStr(theByte))
-            temp_ValueString = New BitArray(sendBytes)
+            Console.WriteLine("No of bytes send " & theByte)
+            tempBITS = New BitArray(sendBytes)
             bitCount = 0
-            byteCount = 0
-            y = 0
-            For theByte = 0 To temp_ValueString.Length - 1
-                If temp_ValueString(theByte) = True Then
+            For theByte = 0 To tempBITS.Length - 1
+                If tempBITS(theByte) = True Then
                     Console.Write("1 ")
-                    BITS = " 1" & BITS
                 Else
                     Console.Write("0 ")
-                    BITS = " 0" & BITS
                 End If
                 bitCount = bitCount + 1
-                If bitCount = 8 And theByte <= temp_ValueString.Length - 1 Then
-                    y = y + 1
+                If bitCount = 8 And theByte <= tempBITS.Length - 1 Then
                     bitCount = 0
-                    BITTEXT = ""
-                    BITS = ""
-                    If theByte <> temp_ValueString.Length - 1 Then
+                    If theByte <> tempBITS.Length - 1 Then
                         Console.WriteLine()
                     End If
                 End If
@@ -279,19 +266,19 @@ Public Class frmEVO_UDP
         Dim DOT2 As Integer = InStr(DOT1, txtIP.Text, ".") + 1
         Dim DOT3 As Integer = InStr(DOT2, txtIP.Text, ".") + 1
         Dim TEMP_I_ADDRESS1 As Integer
-        Dim Temp_I_ADDRESS2 As Integer
+        Dim TEMP_I_ADDRESS2 As Integer
         Dim TEMP_I_ADDRESS3 As Integer
         Dim TEMP_I_ADDRESS4 As Integer
         Dim TEMPADDRESS1 As String = Mid(txtIP.Text, 1, DOT1 - 1)
         TEMP_I_ADDRESS1 = Val(TEMPADDRESS1)
         Dim TEMPADDRESS2 As String = Mid(txtIP.Text, DOT1, DOT2 - DOT1)
-        Temp_I_ADDRESS2 = Val(TEMPADDRESS2)
+        TEMP_I_ADDRESS2 = Val(TEMPADDRESS2)
         Dim TEMPADDRESS3 As String = Mid(txtIP.Text, DOT2, DOT3 - DOT2)
         TEMP_I_ADDRESS3 = Val(TEMPADDRESS3)
         Dim TEMPADDRESS4 As String = Mid(txtIP.Text, DOT3)
         TEMP_I_ADDRESS4 = Val(TEMPADDRESS4)
         sendBytes(8) = TEMP_I_ADDRESS1
-        sendBytes(9) = Temp_I_ADDRESS2
+        sendBytes(9) = TEMP_I_ADDRESS2
         sendBytes(10) = TEMP_I_ADDRESS3
         sendBytes(11) = TEMP_I_ADDRESS4
 
