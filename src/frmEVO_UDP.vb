@@ -162,7 +162,7 @@ Public Class frmEVO_UDP
             sendBytes(19) = &H14  'length of response message (20 bytes)
 
             If chkBit.Checked = True Then
-                For y = 0 To 19
+                For y = 0 To sendBytes.Length - 1
                     'ADD DATA TO THE LISTBOX
                     lbSend.Items.Add(sendBytes(y))
                 Next
@@ -227,7 +227,7 @@ Public Class frmEVO_UDP
             ' requires.
             receivingUdpClient.Connect(GLOIP, GLOINTPORT)
             ' Send the message
-            theByte = receivingUdpClient.Send(sendBytes, 20)
+            theByte = receivingUdpClient.Send(sendBytes, sendBytes.Length)
             Console.WriteLine("No of bytes send " & theByte)
             tempBITS = New BitArray(sendBytes)
             bitCount = 0
